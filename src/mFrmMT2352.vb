@@ -340,7 +340,7 @@ Public Class mFrmMT2352
         mFrmPrint.CntHP.mcntHP_Init()
 
         mFrmPrint.CntHP.mcntHP_NAME(0) = gHeaderTitle
-        mFrmPrint.CntHP.mcntHP_NAME(1) = gstrName
+        mFrmPrint.CntHP.mcntHP_NAME(1) = gstrIni名称
         mFrmPrint.CntHP.mcntHP_NAME(2) = gstrVER
         mFrmPrint.CntHP.mcntHP_NAME(3) = "店舗番号:"
         mFrmPrint.CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
