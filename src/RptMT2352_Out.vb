@@ -467,7 +467,7 @@ Public Class RptMT2352_Out
         lblH9.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm10
         lblH10.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm11
         lblH11.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm12
-        lblH12.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm12
+        lblH12.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm13
         lblH13.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm14
         lblH14.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm15
         lblH15.Text = gudt帳票ヘッダー項目Data(i).mstrHeaderNm16
@@ -524,8 +524,8 @@ Public Class RptMT2352_Out
         Dim drTitle As DataRow
 
         ' Items 1 to 23 are visited in this fixed order. Most items add a range row when mintFlag
-        ' is 1. Items 6, 7, 8 and 19 also add a row on 10 or 11, item 1 on 10, and items 1 and 2
-        ' have their own conditions.
+        ' is 1. Items 1, 6, 7, 8 and 19 also add a row on 10 or 11, and items 1 and 2 have their own
+        ' conditions.
         For intPPC As Integer = 1 To 23
             With gFrmプリント範囲
                 Select Case intPPC
@@ -562,7 +562,7 @@ Public Class RptMT2352_Out
 
                         '店舗選択(自由選択)
                         If .gudt項目Data(intPPC).mintFlag = 10 _
-                            Or .gudt項目Data(intPPC).mintFlag = 10 Then
+                            Or .gudt項目Data(intPPC).mintFlag = 11 Then
 
                             intJ = intJ + 1
 
