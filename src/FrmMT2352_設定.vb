@@ -21,8 +21,18 @@ Public Class FrmMT2352_設定
         mdtbSNAME.Columns.Add("NM2", GetType(String))
         mdtbSNAME.Columns.Add("VALUE1", GetType(Long))
         mdtbSNAME.Columns.Add("VALUE2", GetType(Long))
+        KeyPreview = True
         Controls.Add(mdgvSNAME)
         Controls.Add(mbtn保存)
+    End Sub
+
+    ''' <summary>
+    ''' Esc closes the window; DialogResult ends it even while Mono sees another modal form active.
+    ''' </summary>
+    Private Sub FrmMT2352_設定_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        If e.KeyCode = Keys.Escape Then
+            DialogResult = DialogResult.Cancel
+        End If
     End Sub
 
     Private Sub FrmMT2352_設定_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load

@@ -188,7 +188,8 @@ Public Class Frm集計明細
             End If
         End If
         mcmd.Dispose()
-        Close()
+        ' DialogResult ends the modal window; Mono refuses Close while another modal form is active.
+        DialogResult = DialogResult.OK
     End Sub
 
     Private Sub mbtn中止_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mbtn中止.Click

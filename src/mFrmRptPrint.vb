@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Report window: when shown it runs RptMT2352_Out on gdtbMain and, as gintPrintType says, shows it
-''' (1, until the user closes the window), prints it at once (2) or writes the chosen PDF file (3).
+''' (1, until the user closes the window or presses Esc), prints it at once (2) or writes the chosen
+''' PDF file (3). It ends through DialogResult: Mono refuses Close while another modal form is active.
 ''' </summary>
 Public Class mFrmRptPrint
     Inherits Form
@@ -11,7 +12,14 @@ Public Class mFrmRptPrint
         Text = "印刷プレビュー"
         ClientSize = New Size(1000, 680)
         StartPosition = FormStartPosition.CenterScreen
+        KeyPreview = True
         Controls.Add(Viewer1)
+    End Sub
+
+    Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        If e.KeyCode = Keys.Escape Then
+            DialogResult = DialogResult.Cancel
+        End If
     End Sub
 
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
@@ -33,11 +41,11 @@ Public Class mFrmRptPrint
             Case 2
                 rpt.Document.Printer.PrinterName = If(Trim(gstrPrinterNm) <> "", gstrPrinterNm, gstrIniプリンター)
                 rpt.Document.Print(False, False)
-                Close()
+                DialogResult = DialogResult.OK
             Case 3
                 Dim pdf As New DataDynamics.ActiveReports.Export.Pdf.PdfExport
                 pdf.Export(rpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                Close()
+                DialogResult = DialogResult.OK
         End Select
     End Sub
 

@@ -54,7 +54,7 @@ Namespace Global.Frmプリント範囲
                 mblnSel(intI) = mclbList.GetItemChecked(intI)
             Next
             sub選択_SET()
-            Close()
+            DialogResult = DialogResult.OK
         End Sub
 
         Protected Overridable Sub sub選択_SET()
