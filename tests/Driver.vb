@@ -77,13 +77,16 @@ Public Module Driver
 
         AddHandler tmr.Tick,
             Sub()
+                If Environment.GetEnvironmentVariable("DRV") IsNot Nothing Then Console.WriteLine("tick " & intStep & " top=" & TypeName(fncTop()) & " " & fncTop()?.Text)
                 If Now > dtmEnd Then
                     tmr.Stop()
                     strFail = "timed out at step " & intStep
                     Application.Exit()
                 ElseIf intStep < steps.Length AndAlso steps(intStep).ready() Then
+                    ' Posted, not run in the tick: Mono does not tick a timer again inside its own tick,
+                    ' so a window the step opens would wait for ever.
                     intStep += 1
-                    steps(intStep - 1).act()
+                    fncTop().BeginInvoke(steps(intStep - 1).act)
                 End If
             End Sub
         tmr.Start()
@@ -106,6 +109,13 @@ Public Module Driver
 
     Public Sub subKey(ByVal frm As Form, ByVal keyData As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(keyData)})
+    End Sub
+
+    ''' <summary>
+    ''' A mouse click (PerformClick skips a button that takes no focus).
+    ''' </summary>
+    Public Sub subClick(ByVal ctl As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {EventArgs.Empty})
     End Sub
 
     ''' <summary>

@@ -309,9 +309,14 @@ Namespace Global.Frmプリント範囲
         '=========================================================================================
         '   入力項目のイベント
         '=========================================================================================
+        ''' <summary>
+        ''' The box's Memo1 on the function bar, unless an input error is shown there.
+        ''' </summary>
         Private Sub subGot(ByVal intI As Integer)
-            CntFP.mcntFPstrMsg = Trim(gudt項目Data(intI).mstrMemo1)
-            CntFP.cntsubFP_Disp(5)
+            If mblnERR_On = False Then
+                CntFP.mcntFPstrMsg = Trim(gudt項目Data(intI).mstrMemo1)
+                CntFP.cntsubFP_Disp(5)
+            End If
             RaiseEvent Frmプリント範囲_Got(intI)
         End Sub
 
