@@ -42,6 +42,7 @@ Public Class DialogTest
                              blnErr.Add(d.mblnERR_On)
                              subType(d.txt年月From, "2026/13")
                              blnErr.Add(d.mblnERR_On)
+                             d.txt年月From.Focus()
                              d.mblnChk_Cancel = True
                              subType(d.txt年月From, "2026/11")
                              blnErr.Add(d.mblnERR_On)
