@@ -19,6 +19,7 @@ Public Module Driver
     Public Class ScriptStep
         Public ready As Func(Of Boolean)
         Public act As Action
+        Public blnIdle As Boolean           'only once the actions before it have returned
     End Class
 
     '=========================================================================================
@@ -71,22 +72,27 @@ Public Module Driver
     '=========================================================================================
     Public Sub subRun(ParamArray steps() As ScriptStep)
         Dim intStep As Integer = 0
+        Dim intBusy As Integer = 0
         Dim dtmEnd As Date = Now.AddSeconds(60)
         Dim strFail As String = Nothing
         Dim tmr As New Timer With {.Interval = 50}
 
         AddHandler tmr.Tick,
             Sub()
-                If Environment.GetEnvironmentVariable("DRV") IsNot Nothing Then Console.WriteLine("tick " & intStep & " top=" & TypeName(fncTop()) & " " & fncTop()?.Text)
                 If Now > dtmEnd Then
                     tmr.Stop()
                     strFail = "timed out at step " & intStep
                     Application.Exit()
-                ElseIf intStep < steps.Length AndAlso steps(intStep).ready() Then
+                ElseIf intStep < steps.Length AndAlso Not (steps(intStep).blnIdle And intBusy > 0) AndAlso steps(intStep).ready() Then
                     ' Posted, not run in the tick: Mono does not tick a timer again inside its own tick,
                     ' so a window the step opens would wait for ever.
+                    Dim act As Action = steps(intStep).act
                     intStep += 1
-                    fncTop().BeginInvoke(steps(intStep - 1).act)
+                    intBusy += 1
+                    fncTop().BeginInvoke(Sub()
+                                             act()
+                                             intBusy -= 1
+                                         End Sub)
                 End If
             End Sub
         tmr.Start()
@@ -101,10 +107,12 @@ Public Module Driver
     End Function
 
     ''' <summary>
-    ''' Acts on the print-range dialog once it is the form on top.
+    ''' Acts on the print-range dialog once it is the form on top and what the steps before did is over.
     ''' </summary>
     Public Function fncDialog(ByVal act As Action(Of Frmプリント範囲.mFrmプリント範囲)) As ScriptStep
-        Return fncStep(Function() gFrmプリント範囲 IsNot Nothing AndAlso fncTop() Is gFrmプリント範囲, Sub() act(gFrmプリント範囲))
+        Dim stp As ScriptStep = fncStep(Function() gFrmプリント範囲 IsNot Nothing AndAlso fncTop() Is gFrmプリント範囲, Sub() act(gFrmプリント範囲))
+        stp.blnIdle = True
+        Return stp
     End Function
 
     Public Sub subKey(ByVal frm As Form, ByVal keyData As Keys)
@@ -135,7 +143,7 @@ Public Module Driver
     End Sub
 
     ''' <summary>
-    ''' Answers the save dialog with a file (Nothing: cancels it).
+    ''' Answers the save dialog with a new file (Nothing: cancels it).
     ''' </summary>
     Public Function fncSaveAs(ByVal strFile As String) As ScriptStep
         Return fncStep(Function() TypeName(fncTop()) = "DialogForm",
@@ -144,6 +152,7 @@ Public Module Driver
                            If strFile Is Nothing Then
                                frm.CancelButton.PerformClick()
                            Else
+                               File.Delete(strFile)
                                fncControls(frm).OfType(Of ComboBox).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = strFile
                                frm.AcceptButton.PerformClick()
                            End If
