@@ -1,0 +1,71 @@
+Imports Npgsql
+Imports MT2352
+
+''' <summary>
+''' Job 7: Shift+F5 opens FrmMT2352_設定, which saves the 業態 names in one transaction.
+''' </summary>
+Public Class SettingsTest
+
+    ''' <summary>
+    ''' Shift+F5, edit the rows, 保存 (its message to strMsg), Esc.
+    ''' </summary>
+    Private Function fncEdit(ByVal edit As Action(Of DataTable), ByVal strMsg As List(Of String)) As ScriptStep()
+        Return {fncKey(17),
+                fncStep(Function() TypeOf fncTop() Is FrmMT2352_設定,
+                        Sub()
+                            edit(fncControls(fncTop()).OfType(Of DataGridView).First.DataSource)
+                            fncControls(fncTop()).OfType(Of Button).First.PerformClick()
+                        End Sub),
+                fncMsgBox(AddressOf strMsg.Add),
+                fncStep(Function() TypeOf fncTop() Is FrmMT2352_設定, Sub() subKey(fncTop(), Keys.Escape))}
+    End Function
+
+    Private Function fncRows() As String
+        Dim strRows As String = ""
+        Using cnn As New NpgsqlConnection(strCnn)
+            cnn.Open()
+            Using dr = New NpgsqlCommand("SELECT SUB, NM FROM M_SNAME WHERE KAISYA = 1 AND MAIN = 51 ORDER BY SUB", cnn).ExecuteReader()
+                While dr.Read()
+                    strRows &= dr(0) & ":" & dr(1) & ";"
+                End While
+            End Using
+        End Using
+        Return strRows
+    End Function
+
+    <Fact>
+    Public Sub Save_AddThenChangeAndDelete()
+        Dim strMsg As New List(Of String)
+        Dim intListed As Integer
+        subSetup()
+
+        subRun(fncEdit(Sub(t)
+                           t.Rows.Add(1, "スーパー")
+                           t.Rows.Add(2, "ドラッグ")
+                       End Sub, strMsg).Concat(
+               fncEdit(Sub(t)
+                           intListed = t.Rows.Count
+                           t.Rows(1)("NM") = "薬局"
+                           t.Rows(0).Delete()
+                       End Sub, strMsg)).Concat({fncKey(1)}).ToArray)
+
+        Assert.Equal(2, intListed)
+        Assert.Equal({"保存しました。", "保存しました。"}, strMsg)
+        Assert.Equal("2:薬局;", fncRows())
+    End Sub
+
+    <Fact>
+    Public Sub Save_SubTwice_RefusedNothingSaved()
+        Dim strMsg As New List(Of String)
+        subSetup(Nothing, "INSERT INTO M_SNAME (KAISYA, MAIN, SUB, NM) VALUES (1, 51, 1, 'スーパー');")
+
+        subRun(fncEdit(Sub(t)
+                           t.Rows.Add(2, "ドラッグ")
+                           t.Rows.Add(2, "薬局")
+                       End Sub, strMsg).Concat({fncKey(1)}).ToArray)
+
+        Assert.StartsWith("保存できませんでした。", strMsg(0))
+        Assert.Equal("1:スーパー;", fncRows())
+    End Sub
+
+End Class
