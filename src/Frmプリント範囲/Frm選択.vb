@@ -4,8 +4,8 @@ Namespace Global.Frmプリント範囲
 
     ''' <summary>
     ''' Master list form: the codes and names of one master of the company, each with a tick box.
-    ''' 決定 keeps the ticks (sub選択_SET hands them to the members the callers read); closing the
-    ''' window keeps the earlier ones.
+    ''' 決定 keeps the codes and their ticks (sub選択_SET hands them to the members the callers read);
+    ''' closing the window keeps the earlier ones.
     ''' </summary>
     Public Class FrmMs_Get
         Inherits Form
@@ -15,6 +15,7 @@ Namespace Global.Frmプリント範囲
         Protected mstrSQL As String
         Protected mintCd() As Integer = {}
         Protected mblnSel() As Boolean = {}
+        Private mintList() As Integer = {}
         Private mclbList As New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True}
         Private WithEvents mbtnOK As New Button With {.Text = "決定", .Dock = DockStyle.Bottom}
 
@@ -45,10 +46,11 @@ Namespace Global.Frmプリント範囲
                     End While
                 End Using
             End Using
-            mintCd = lstCd.ToArray
+            mintList = lstCd.ToArray
         End Sub
 
         Private Sub mbtnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mbtnOK.Click
+            mintCd = mintList
             ReDim mblnSel(mintCd.Length - 1)
             For intI As Integer = 0 To mintCd.Length - 1
                 mblnSel(intI) = mclbList.GetItemChecked(intI)
