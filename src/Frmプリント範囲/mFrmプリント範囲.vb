@@ -252,7 +252,7 @@ Namespace Global.Frmプリント範囲
                 mtxtFrom(intI).Visible = blnShow And Not blnSel
                 mtxtTo(intI).Visible = blnShow And Not blnSel And .mintToTxtFlag = 1
                 mlblKara(intI).Location = New Point(mtxtFrom(intI).Right + 4, .mintPosY + 3)
-                mlblKara(intI).Visible = mtxtTo(intI).Visible
+                mlblKara(intI).Visible = blnShow And Not blnSel And .mintToTxtFlag = 1
             End With
         End Sub
 
