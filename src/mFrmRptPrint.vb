@@ -10,7 +10,7 @@ Public Class mFrmRptPrint
 
     Public Sub New()
         Text = "印刷プレビュー"
-        ClientSize = New Size(1000, 680)
+        ClientSize = New Size(1180, 860)
         StartPosition = FormStartPosition.CenterScreen
         KeyPreview = True
         Controls.Add(Viewer1)

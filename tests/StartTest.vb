@@ -34,4 +34,16 @@ Public Class StartTest
         Assert.True(File.Exists(strDef))
     End Sub
 
+    <Fact>
+    Public Sub Start_BrokenDefinition_Message90AndEnds()
+        Dim strMsg As String = Nothing
+        subSetup()
+        File.WriteAllText(strDef, "broken")
+
+        subRun(fncMsgBox(Sub(s) strMsg = s))
+
+        Assert.Equal("画面定義ファイルが読み込めません。", strMsg)
+        Assert.Null(gFrmプリント範囲)
+    End Sub
+
 End Class
