@@ -61,6 +61,13 @@ Namespace Global.Frmプリント範囲
 
         Protected Overridable Sub sub選択_SET()
         End Sub
+
+        ''' <summary>
+        ''' The kept list as an array of T, each made from a code and its tick.
+        ''' </summary>
+        Protected Function fncSel_SET(Of T)(ByVal fncMake As Func(Of Integer, Boolean, T)) As T()
+            Return mintCd.Select(Function(intCd, intI) fncMake(intCd, mblnSel(intI))).ToArray
+        End Function
     End Class
 
     Public Structure udtSEL_SET
@@ -83,12 +90,8 @@ Namespace Global.Frmプリント範囲
         End Sub
 
         Protected Overrides Sub sub選択_SET()
-            mintTenpo_Max = mintCd.Length
-            ReDim mudtTENPO_SET(mintTenpo_Max - 1)
-            For intI As Integer = 0 To mintTenpo_Max - 1
-                mudtTENPO_SET(intI).intCd = mintCd(intI)
-                mudtTENPO_SET(intI).blnTSEL = mblnSel(intI)
-            Next
+            mudtTENPO_SET = fncSel_SET(Function(intCd, blnSel) New udtTENPO_SET With {.intCd = intCd, .blnTSEL = blnSel})
+            mintTenpo_Max = mudtTENPO_SET.Length
         End Sub
     End Class
 
@@ -107,12 +110,8 @@ Namespace Global.Frmプリント範囲
         End Sub
 
         Protected Overrides Sub sub選択_SET()
-            mintBumon_Max = mintCd.Length
-            ReDim mudtBUMON_SET(mintBumon_Max - 1)
-            For intI As Integer = 0 To mintBumon_Max - 1
-                mudtBUMON_SET(intI).intCd = mintCd(intI)
-                mudtBUMON_SET(intI).blnBSEL = mblnSel(intI)
-            Next
+            mudtBUMON_SET = fncSel_SET(Function(intCd, blnSel) New udtBUMON_SET With {.intCd = intCd, .blnBSEL = blnSel})
+            mintBumon_Max = mudtBUMON_SET.Length
         End Sub
     End Class
 
@@ -130,12 +129,8 @@ Namespace Global.Frmプリント範囲
         End Sub
 
         Protected Overrides Sub sub選択_SET()
-            mintSel_Max = mintCd.Length
-            ReDim mudtSel_SET(mintSel_Max - 1)
-            For intI As Integer = 0 To mintSel_Max - 1
-                mudtSel_SET(intI).intCd = mintCd(intI)
-                mudtSel_SET(intI).blnSEL = mblnSel(intI)
-            Next
+            mudtSel_SET = fncSel_SET(Function(intCd, blnSel) New udtSEL_SET With {.intCd = intCd, .blnSEL = blnSel})
+            mintSel_Max = mudtSel_SET.Length
         End Sub
     End Class
 
