@@ -222,6 +222,7 @@ Namespace Global.Frmプリント範囲
             With gudt項目Data(intI)
                 Dim blnShow As Boolean = .mintFlag <> 0
                 Dim blnSel As Boolean = mbtnSel(intI) IsNot Nothing And (.mintFlag = 10 Or .mintFlag = 11)
+                Dim blnTo As Boolean = blnShow And Not blnSel And .mintToTxtFlag = 1
                 Dim intX As Integer = .mintPosX + 130
                 Dim strFormat As String = IIf(intI = 2, "yyyy/MM", IIf(.mintNnsMaxByte >= 10, "yyyy/MM/dd", "yyyyMMdd"))
 
@@ -250,9 +251,9 @@ Namespace Global.Frmプリント範囲
                     intX = txt.Right + 24
                 Next
                 mtxtFrom(intI).Visible = blnShow And Not blnSel
-                mtxtTo(intI).Visible = blnShow And Not blnSel And .mintToTxtFlag = 1
+                mtxtTo(intI).Visible = blnTo
                 mlblKara(intI).Location = New Point(mtxtFrom(intI).Right + 4, .mintPosY + 3)
-                mlblKara(intI).Visible = blnShow And Not blnSel And .mintToTxtFlag = 1
+                mlblKara(intI).Visible = blnTo
             End With
         End Sub
 
