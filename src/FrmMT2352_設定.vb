@@ -2,14 +2,16 @@ Imports Npgsql
 
 ''' <summary>
 ''' Settings: the company's その他名 rows of MAIN 51 (業態 names: SUB, NM, NM2, VALUE1, VALUE2), edited
-''' in a grid and saved in one transaction. A save the database refuses keeps nothing.
+''' in a grid (追加 adds an empty row to type into) and saved in one transaction. A save the database
+''' refuses keeps nothing.
 ''' </summary>
 Public Class FrmMT2352_設定
     Inherits Form
 
     Private Const mintMAIN As Integer = 51
     Private mdtbSNAME As New DataTable
-    Private mdgvSNAME As New DataGridView With {.Dock = DockStyle.Fill}
+    Private mdgvSNAME As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False}
+    Private WithEvents mbtn追加 As New Button With {.Text = "追加", .Dock = DockStyle.Bottom}
     Private WithEvents mbtn保存 As New Button With {.Text = "保存", .Dock = DockStyle.Bottom}
 
     Public Sub New()
@@ -23,6 +25,7 @@ Public Class FrmMT2352_設定
         mdtbSNAME.Columns.Add("VALUE2", GetType(Long))
         KeyPreview = True
         Controls.Add(mdgvSNAME)
+        Controls.Add(mbtn追加)
         Controls.Add(mbtn保存)
     End Sub
 
@@ -44,6 +47,15 @@ Public Class FrmMT2352_設定
         End With
         mdtbSNAME.AcceptChanges()
         mdgvSNAME.DataSource = mdtbSNAME
+    End Sub
+
+    ''' <summary>
+    ''' An empty row of the table with its SUB as the current cell (Mono's DataGridView breaks on the grid's own new row).
+    ''' </summary>
+    Private Sub mbtn追加_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mbtn追加.Click
+        mdtbSNAME.Rows.Add()
+        mdgvSNAME.CurrentCell = mdgvSNAME.Rows(mdgvSNAME.Rows.Count - 1).Cells("SUB")
+        mdgvSNAME.Focus()
     End Sub
 
     Private Sub mbtn保存_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mbtn保存.Click

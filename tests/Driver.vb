@@ -82,6 +82,10 @@ Public Module Driver
                 If Now > dtmEnd Then
                     tmr.Stop()
                     strFail = "timed out at step " & intStep
+                    ' Application.Exit ends no modal loop under Mono: each open form ends its own.
+                    For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToArray
+                        frm.DialogResult = DialogResult.Cancel
+                    Next
                     Application.Exit()
                 ElseIf intStep < steps.Length AndAlso Not (steps(intStep).blnIdle And intBusy > 0) AndAlso steps(intStep).ready() Then
                     ' Posted, not run in the tick: Mono does not tick a timer again inside its own tick,
@@ -115,8 +119,8 @@ Public Module Driver
         Return stp
     End Function
 
-    Public Sub subKey(ByVal frm As Form, ByVal keyData As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(keyData)})
+    Public Sub subKey(ByVal ctl As Control, ByVal keyData As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {New KeyEventArgs(keyData)})
     End Sub
 
     ''' <summary>

@@ -7,18 +7,42 @@ Imports MT2352
 Public Class SettingsTest
 
     ''' <summary>
-    ''' Shift+F5, edit the rows, 保存 (its message to strMsg), Esc.
+    ''' Shift+F5, edit the rows in the grid, 保存 (its message to strMsg), Esc.
     ''' </summary>
-    Private Function fncEdit(ByVal edit As Action(Of DataTable), ByVal strMsg As List(Of String)) As ScriptStep()
+    Private Function fncEdit(ByVal edit As Action(Of DataGridView), ByVal strMsg As List(Of String)) As ScriptStep()
         Return {fncKey(17),
                 fncStep(Function() TypeOf fncTop() Is FrmMT2352_設定,
                         Sub()
-                            edit(fncControls(fncTop()).OfType(Of DataGridView).First.DataSource)
-                            fncControls(fncTop()).OfType(Of Button).First.PerformClick()
+                            edit(fncControls(fncTop()).OfType(Of DataGridView).First)
+                            subClick(fncButton("保存"))
                         End Sub),
                 fncMsgBox(AddressOf strMsg.Add),
                 fncStep(Function() TypeOf fncTop() Is FrmMT2352_設定, Sub() subKey(fncTop(), Keys.Escape))}
     End Function
+
+    Private Function fncButton(ByVal strText As String) As Button
+        Return fncControls(fncTop()).OfType(Of Button).First(Function(b) b.Text = strText)
+    End Function
+
+    ''' <summary>
+    ''' Types into a cell as a user does: a click on it, the text in its editing box, Enter.
+    ''' </summary>
+    Private Sub subCell(ByVal cell As DataGridViewCell, ByVal strText As String)
+        cell.DataGridView.CurrentCell = cell
+        cell.DataGridView.BeginEdit(True)
+        cell.DataGridView.EditingControl.Text = strText
+        cell.DataGridView.EndEdit()
+    End Sub
+
+    ''' <summary>
+    ''' 追加, then SUB into the cell it makes current and the name beside it.
+    ''' </summary>
+    Private Sub subAdd(ByVal dgv As DataGridView, ByVal strSUB As String, ByVal strNM As String)
+        subClick(fncButton("追加"))
+        Dim row As DataGridViewRow = dgv.CurrentCell.OwningRow
+        subCell(dgv.CurrentCell, strSUB)
+        subCell(row.Cells("NM"), strNM)
+    End Sub
 
     Private Function fncRows() As String
         Dim strRows As String = ""
@@ -39,14 +63,16 @@ Public Class SettingsTest
         Dim intListed As Integer
         subSetup()
 
-        subRun(fncEdit(Sub(t)
-                           t.Rows.Add(1, "スーパー")
-                           t.Rows.Add(2, "ドラッグ")
+        subRun(fncEdit(Sub(g)
+                           subAdd(g, "1", "スーパー")
+                           subAdd(g, "2", "ドラッグ")
                        End Sub, strMsg).Concat(
-               fncEdit(Sub(t)
-                           intListed = t.Rows.Count
-                           t.Rows(1)("NM") = "薬局"
-                           t.Rows(0).Delete()
+               fncEdit(Sub(g)
+                           intListed = g.Rows.Count
+                           subCell(g.Rows(1).Cells("NM"), "薬局")
+                           g.CurrentCell = g.Rows(0).Cells(0)
+                           g.Rows(0).Selected = True
+                           subKey(g, Keys.Delete)
                        End Sub, strMsg)).Concat({fncKey(1)}).ToArray)
 
         Assert.Equal(2, intListed)
@@ -59,9 +85,9 @@ Public Class SettingsTest
         Dim strMsg As New List(Of String)
         subSetup(Nothing, "INSERT INTO M_SNAME (KAISYA, MAIN, SUB, NM) VALUES (1, 51, 1, 'スーパー');")
 
-        subRun(fncEdit(Sub(t)
-                           t.Rows.Add(2, "ドラッグ")
-                           t.Rows.Add(2, "薬局")
+        subRun(fncEdit(Sub(g)
+                           subAdd(g, "2", "ドラッグ")
+                           subAdd(g, "2", "薬局")
                        End Sub, strMsg).Concat({fncKey(1)}).ToArray)
 
         Assert.StartsWith("保存できませんでした。", strMsg(0))
