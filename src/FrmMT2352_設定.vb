@@ -47,6 +47,10 @@ Public Class FrmMT2352_設定
         End With
         mdtbSNAME.AcceptChanges()
         mdgvSNAME.DataSource = mdtbSNAME
+        ' Unsorted, so that no edit moves a row (Mono's DataGridView loses the current cell when one does).
+        For Each dgvColumn As DataGridViewColumn In mdgvSNAME.Columns
+            dgvColumn.SortMode = DataGridViewColumnSortMode.NotSortable
+        Next
     End Sub
 
     ''' <summary>
