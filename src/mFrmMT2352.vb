@@ -2016,7 +2016,7 @@ Public Class mFrmMT2352
             'サイズ
             If gudt項目Data(18).mintFlag = 1 Then
                 If CType(gFrmプリント範囲.txtサイズFrom.Text, Long) = 0 And _
-                   CType(gFrmプリント範囲.txtサイズTo.Text, Long) >= 999 Then
+                   CType(gFrmプリント範囲.txtサイズTo.Text, Long) >= 99999 Then
                 Else
                     .gPara基本(43).blnWhereFlag = True
                     If gudt項目Data(18).mintToTxtFlag = 1 Then

@@ -91,6 +91,11 @@ Public Class AggregationTest
                                                      subType(d.txt部門To, "10")
                                                  End Sub)).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
 
+        ' 入庫店舗 0 to 1000 leaves out the purchases received at store 2000.
+        subSetup(Nothing, strData & "UPDATE URTZM SET NTENPO = 2000 WHERE TENPO = 3;")
+        subDefinition("入庫店舗*:   ,0000,", "入庫店舗*:   ,0001,")
+        Assert.Equal({"100,1", "100,2", "200,1"}, fncCsv(fncDialog(Sub(d) subType(d.txtサイズTo, "1000"))).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
+
         subSetup(Nothing, strData)
         subDefinition("店舗*: 　　　　,0001,", "店舗*: 　　　　,0010,")
         Assert.Equal({"100,1", "200,1", "200,3"},
