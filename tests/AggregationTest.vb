@@ -42,6 +42,13 @@ Public Class AggregationTest
         Return File.ReadAllLines(strFile, SJIS)
     End Function
 
+    ''' <summary>
+    ''' Supplier and store ("100,1") of each data line of F8 after the given steps.
+    ''' </summary>
+    Private Function fncCsvKeys(ParamArray steps() As ScriptStep) As IEnumerable(Of String)
+        Return fncCsv(steps).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2))
+    End Function
+
     <Fact>
     Public Sub Csv_Default_OneLinePerSupplierAndStore()
         subSetup(Nothing, strData)
@@ -73,7 +80,7 @@ Public Class AggregationTest
         subSetup(Nothing, strData)
 
         ' Week 2026/11/08–14; supplier 100 at store 1 bought only in the prior year's week.
-        Assert.Equal({"100,1", "100,2", "200,1", "200,3"}, fncCsv(fncDialog(Sub(d) d.rbn2_2.Checked = True)).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
+        Assert.Equal({"100,1", "100,2", "200,1", "200,3"}, fncCsvKeys(fncDialog(Sub(d) d.rbn2_2.Checked = True)))
         Assert.StartsWith("100,山田商事,1,本店,160,-5,155,", fncCsv(fncDialog(Sub(d) d.rbn2_5.Checked = True))(2))
     End Sub
 
@@ -86,27 +93,27 @@ Public Class AggregationTest
 
         subSetup(Sub(c) c.Xml初期設定.Xml処理店舗 = "3", strData)
         subDefinition("部門*: 　　 　 ,0000,", "部門*: 　　 　 ,0001,")
-        Assert.Equal({"200,3"}, fncCsv(fncDialog(Sub(d)
-                                                     subType(d.txt部門From, "10")
-                                                     subType(d.txt部門To, "10")
-                                                 End Sub)).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
+        Assert.Equal({"200,3"}, fncCsvKeys(fncDialog(Sub(d)
+                                                         subType(d.txt部門From, "10")
+                                                         subType(d.txt部門To, "10")
+                                                     End Sub)))
 
         ' 入庫店舗 0 to 1000 leaves out the purchases received at store 2000.
         subSetup(Nothing, strData & "UPDATE URTZM SET NTENPO = 2000 WHERE TENPO = 3;")
         subDefinition("入庫店舗*:   ,0000,", "入庫店舗*:   ,0001,")
-        Assert.Equal({"100,1", "100,2", "200,1"}, fncCsv(fncDialog(Sub(d) subType(d.txtサイズTo, "1000"))).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
+        Assert.Equal({"100,1", "100,2", "200,1"}, fncCsvKeys(fncDialog(Sub(d) subType(d.txtサイズTo, "1000"))))
 
         subSetup(Nothing, strData)
         subDefinition("店舗*: 　　　　,0001,", "店舗*: 　　　　,0010,")
         Assert.Equal({"100,1", "200,1", "200,3"},
-                     fncCsv(fncDialog(Sub(d) subClick(fncControls(d).OfType(Of Button).First(Function(b) b.Visible And b.Text = "選択..."))),
-                            fncStep(Function() TypeOf fncTop() Is Frmプリント範囲.Frm店舗選択,
-                                    Sub()
-                                        Dim clb As CheckedListBox = fncControls(fncTop()).OfType(Of CheckedListBox).First
-                                        clb.SetItemChecked(0, True)
-                                        clb.SetItemChecked(2, True)
-                                        fncControls(fncTop()).OfType(Of Button).First.PerformClick()
-                                    End Sub)).Skip(2).Select(Function(s) s.Split(","c)(0) & "," & s.Split(","c)(2)))
+                     fncCsvKeys(fncDialog(Sub(d) subClick(fncControls(d).OfType(Of Button).First(Function(b) b.Visible And b.Text = "選択..."))),
+                                fncStep(Function() TypeOf fncTop() Is Frmプリント範囲.Frm店舗選択,
+                                        Sub()
+                                            Dim clb As CheckedListBox = fncControls(fncTop()).OfType(Of CheckedListBox).First
+                                            clb.SetItemChecked(0, True)
+                                            clb.SetItemChecked(2, True)
+                                            fncControls(fncTop()).OfType(Of Button).First.PerformClick()
+                                        End Sub)))
     End Sub
 
     <Fact>
