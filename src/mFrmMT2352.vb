@@ -4,7 +4,7 @@ Imports System.Xml.Serialization
 Imports cls共通処理.clsSQL
 Imports cls共通処理.cls日付管理
 Imports System.Text
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 
 ''' <summary>
 ''' Hidden host form. The work happens in the print-range dialog opened from Shown.
