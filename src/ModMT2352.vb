@@ -175,7 +175,7 @@ Public Module ModMT2352
     ''' <summary>
     ''' The 業態 name of a code, from the その他名 rows (MAIN 51) loaded into gdtbSNAME before each run.
     ''' </summary>
-    Public Function fncColor_Nm_Get(ByVal lngCd As Long) As String
+    Public Function fncGyoutai_Nm_Get(ByVal lngCd As Long) As String
         Dim objRow As DataRow = gdtbSNAME.Rows.Find(lngCd)
         If objRow Is Nothing Then
             Return ""

@@ -148,7 +148,7 @@ Public Class RptMT2352_Out
                 Fields("HSIIRE_CD").Value = Format(CInt(.Item("SIIRE")), "#0")
                 Fields("HSIIRE_NM").Value = fncSiire_Nm_Get(CInt(.Item("SIIRE")))
                 Fields("GYOUTAI_CD").Value = Format(CInt(.Item("GYOUTAI")), "#0")
-                Fields("GYOUTAI_NM").Value = fncColor_Nm_Get(CInt(.Item("GYOUTAI")))
+                Fields("GYOUTAI_NM").Value = fncGyoutai_Nm_Get(CInt(.Item("GYOUTAI")))
                 Fields("TENPO_CD").Value = Format(CInt(.Item("TENPO")), "#0")
                 Fields("TENPO_NM").Value = fncTenpo_Nm_Get(CInt(.Item("TENPO")))
 

@@ -60,7 +60,7 @@ Public Class AggregationTest
                       "200,佐藤物産,1,本店,30,-2,28,0.00,900,-60,0,840,0.00,84.00,1800,-120,0,1680,0.00,",
                       "200,佐藤物産,3,北店,7,0,7,0.00,70,0,0,70,0.00,0.00,140,0,0,140,0.00,"}, fncCsv())
         Assert.Equal(Path.GetTempPath().TrimEnd("/"c), fncIni().XmlCSV_WRITE_PATHLast)
-        Assert.Equal("スーパー", fncColor_Nm_Get(1))
+        Assert.Equal("スーパー", fncGyoutai_Nm_Get(1))
     End Sub
 
     <Fact>
