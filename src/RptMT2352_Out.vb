@@ -127,7 +127,7 @@ Public Class RptMT2352_Out
     ''' <param name="sender"></param>
     ''' <param name="eArgs"></param>
     ''' <remarks></remarks>
-    Private Sub RptMT2351_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) _
+    Private Sub RptMT2352_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) _
         Handles Me.FetchData
 
         ' mintI past the last row ends the data, and with zero rows this happens on the first
@@ -223,7 +223,7 @@ Public Class RptMT2352_Out
         End If
 
 
-    End Sub '** RptMT2351_Out_FetchData **
+    End Sub '** RptMT2352_Out_FetchData **
 
     ''' <summary>
     ''' Stripe counter for Detail_Format. The reset in DataInitialize replaces this starting value
