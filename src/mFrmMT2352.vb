@@ -1706,7 +1706,7 @@ Public Class mFrmMT2352
 
         Dim mFrmPrint As New mFrmRptPrint
         Dim RetInt As Integer
-        Dim mFrm部門選択 As FrmMT2352_設定
+        Dim mFrm設定 As FrmMT2352_設定
 
         With gFrmプリント範囲
 
@@ -1720,9 +1720,9 @@ Public Class mFrmMT2352
 
             Select Case e
                 Case 17                                             '設定
-                    mFrm部門選択 = New FrmMT2352_設定
-                    mFrm部門選択.ShowDialog()
-                    mFrm部門選択 = Nothing
+                    mFrm設定 = New FrmMT2352_設定
+                    mFrm設定.ShowDialog()
+                    mFrm設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
                 Case 1                                              '終了
