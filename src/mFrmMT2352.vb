@@ -416,11 +416,11 @@ Public Class mFrmMT2352
         mFrmPrint.CntFP.mcntFPcolBColor(17) = Color.LightGray
         mFrmPrint.CntFP.mcntFPcolFColor(17) = Color.Black
 
-        Dim Fkkk As Integer
+        Dim intKey As Integer
         ' Copies the enable flags of keys 1 to 24 from the function bar to Fkey.
-        For Fkkk = 1 To 24
-            mFrmPrint.Fkey(Fkkk) = mFrmPrint.CntFP.mcntFPintF_FUNC(Fkkk)
-        Next Fkkk
+        For intKey = 1 To 24
+            mFrmPrint.Fkey(intKey) = mFrmPrint.CntFP.mcntFPintF_FUNC(intKey)
+        Next intKey
 
         mFrmPrint.CntFP.cntsubFP_Disp(1)
 
