@@ -1779,7 +1779,7 @@ Public Class mFrmMT2352
 
                             ' The report form opens only when a file was chosen, that is, status
                             ' 0.
-                            RetInt = subPDFFile_Out()
+                            RetInt = fncPDFFile_Out()
                             If RetInt = 0 Then
                                 gintPrintType = 3                       '印刷処理(3:ＰＤＦ)
                                 mFrmPrint.ShowDialog()
@@ -2239,7 +2239,7 @@ Public Class mFrmMT2352
     ''' Reuses the CSV file-dialog fields of gobjCommDB. It always starts from gstrIniPDF_PATH, and
     ''' the chosen folder is not remembered.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
 
         Dim lngPDF_File_Status As Integer
 
@@ -2293,7 +2293,7 @@ Public Class mFrmMT2352
 
         End Select
 
-        subPDFFile_Out = lngPDF_File_Status
+        fncPDFFile_Out = lngPDF_File_Status
 
 
 
