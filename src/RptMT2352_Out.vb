@@ -316,7 +316,7 @@ Public Class RptMT2352_Out
         Dim dtbTitleOrder As DataTable
         strsort = " POSY "
 
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
 
         ' intTitle starts at -1 and is raised once per added row, so it ends as the index of the
         ' last condition row. With no conditions it stays -1 and no condition label is filled.
@@ -338,8 +338,8 @@ Public Class RptMT2352_Out
                 dtbTitleOrder.ImportRow(dtv2.Row)
             Next
 
-            dtbTitle.Clear()   'dtbTiltleデータをクリア
-            dtbTitle = dtbTitleOrder   '並び変えたdtbTitleをdbTiltleに渡す
+            dtbTitle.Clear()   'dtbTitleデータをクリア
+            dtbTitle = dtbTitleOrder   '並び変えたdtbTitleをdtbTitleに渡す
         End With
 
         '検索条件印字
@@ -484,7 +484,7 @@ Public Class RptMT2352_Out
     ''' </summary>
     ''' <param name="dtbtitle"></param>
     ''' <remarks></remarks>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
 
         '******************************
         'dtbTitleの定義(型)
