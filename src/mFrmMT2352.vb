@@ -471,10 +471,10 @@ Public Class mFrmMT2352
     Private Sub subCommand_処理()
         ' An empty or non-numeric first argument gives 処理タイプ 0. Val reads leading digits, so
         ' "2abc" gives 2.
-        If gudtCommandData(1).mstrConnand = "" Then
+        If gudtCommandData(1).mstrCommand = "" Then
             gint処理タイプ = 0
         Else
-            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrConnand))
+            gint処理タイプ = CInt(Val(gudtCommandData(1).mstrCommand))
         End If
     End Sub
 
@@ -935,15 +935,15 @@ Public Class mFrmMT2352
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0                                       '処理タイプ
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1                                       '作成タイプ
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2                                       '行項目
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3                                       '集計対象項目
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4                                       '単位タイプ
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next intI
     End Sub

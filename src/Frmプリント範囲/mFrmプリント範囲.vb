@@ -29,7 +29,7 @@ Namespace Global.Frmプリント範囲
     End Structure
 
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     ''' <summary>
