@@ -109,7 +109,7 @@ Public Class RptMT2352_Out
         Fields("DATE").Value = Format(Now, "印字日時 : " & "yyyy年MM月dd日 HH:mm:ss")
 
         'プログレスバー初期化
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
         gcntFP.mcntFPintPbar(1) = 0
         gcntFP.cntsubFP_Disp(6)
         gcntFP.Refresh()  '再描画
@@ -120,7 +120,7 @@ Public Class RptMT2352_Out
     ''' This initializer runs when the report object is built, so the row count is fixed at that
     ''' moment. gdtbMain must be filled before New is called, and rows added later are not fetched.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     ''' <summary>
     ''' Fetchイベントでデータを取得する
     ''' </summary>
@@ -133,7 +133,7 @@ Public Class RptMT2352_Out
         ' mintI past the last row ends the data, and with zero rows this happens on the first
         ' call. mintI is never reset after its declaration, so one instance fetches gdtbMain only
         ' once.
-        If mintI > mintDitailMax - 1 Then      '明細数の取得(ActiveReportのFetchDataイベントを発生させない)
+        If mintI > mintDetailMax - 1 Then      '明細数の取得(ActiveReportのFetchDataイベントを発生させない)
             eArgs.EOF = True
         Else
             With gdtbMain.Rows(mintI)
@@ -208,7 +208,7 @@ Public Class RptMT2352_Out
                 End If
 
                 ' mintI is raised before the bar update, so the bar shows the rows fetched so far
-                ' and reaches mintDitailMax on the last row.
+                ' and reaches mintDetailMax on the last row.
                 mintI = mintI + 1
                 ' EOF False tells the report a row is ready, and FetchData is called again until
                 ' EOF is True.
