@@ -878,7 +878,7 @@ Public Class RptMT2352_Out
                             drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt品番From.Text
-                            drTitle("TO") = gFrmプリント範囲.txt品番to.Text
+                            drTitle("TO") = gFrmプリント範囲.txt品番To.Text
                             drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
                             dtbTitle.Rows.Add(drTitle)
 
