@@ -92,7 +92,7 @@ Public Class RptMT2352_Out
         Fields.Add("UKEI_Z")
 
         'カウンタ初期化
-        i = 0
+        mintGrpRow = 0
         mintPage = 0
         mintGyo = 0
 
@@ -229,7 +229,7 @@ Public Class RptMT2352_Out
     ''' Stripe counter for Detail_Format. The reset in DataInitialize replaces this starting value
     ''' of 1 before any row is formatted.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintGrpRow As Integer = 1
     ''' <summary>
     ''' グループ毎に背景色を交互にする
     ''' </summary>
@@ -244,15 +244,15 @@ Public Class RptMT2352_Out
         ' detail is formatted.
         Me.Detail.AddBookmark("(" & Me.lblSIIRE.Text & Me.lblHSIIRE_CD.Text & ")" & Me.lblHSIIRE_NM.Text & "\(" & Me.lblH7.Text & Me.txtTENPO_CD.Text & ")" & Me.txtTENPO_NM.Text)
 
-        ' i is 0 for the first row of each group, since it is reset in DataInitialize and in the
-        ' group footer. Rows therefore run WhiteSmoke, White, WhiteSmoke and so on.
-        If i Mod 2 = 0 Then
+        ' mintGrpRow is 0 for the first row of each group, since it is reset in DataInitialize and
+        ' in the group footer. Rows therefore run WhiteSmoke, White, WhiteSmoke and so on.
+        If mintGrpRow Mod 2 = 0 Then
             Me.Detail.BackColor = Color.WhiteSmoke
         Else
             Me.Detail.BackColor = Color.White
         End If
 
-        i = i + 1
+        mintGrpRow = mintGrpRow + 1
 
     End Sub
     Private Sub GrpFSIIRE_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) _
@@ -299,7 +299,7 @@ Public Class RptMT2352_Out
 
         ' Resetting the stripe counter after each supplier footer makes every group's first store
         ' row WhiteSmoke, whatever the row count of the previous group.
-        i = 0
+        mintGrpRow = 0
     End Sub
 
 #Region "サブルーチン"
