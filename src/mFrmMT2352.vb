@@ -883,11 +883,7 @@ Public Class mFrmMT2352
     ''' Needs at least 19 fields, in the order given by the Xml名称 legend.
     ''' </summary>
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim mintIndex As Integer
-
-        mintIndex = intI
-
-        With gudt項目Data(mintIndex)
+        With gudt項目Data(intI)
             .mstrName = strData(1)                                          '項目名
             .mintFlag = strData(2)
             .mintKey = strData(3)
@@ -953,12 +949,7 @@ Public Class mFrmMT2352
     ''' Needs at least 31 fields. Header names 1 to 30 are taken.
     ''' </summary>
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim mintIndex As Integer
-
-        mintIndex = intI
-
-
-        With gudt帳票ヘッダー項目Data(mintIndex)
+        With gudt帳票ヘッダー項目Data(intI)
 
             .mstrHeaderNm1 = strData(1)
             .mstrHeaderNm2 = strData(2)
