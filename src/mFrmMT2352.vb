@@ -1196,7 +1196,6 @@ Public Class mFrmMT2352
 
     Private Sub subＣＳＶ書出処理()
 
-        Dim strCSV_Write_File_Name As String
         Dim lngCSV_Write_Status As Integer
 
         With gobjCommDB
@@ -1220,7 +1219,6 @@ Public Class mFrmMT2352
 
         'ファイル選択
         gobjCommDB.pfcCSV_Write_Main()
-        strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
         lngCSV_Write_Status = gobjCommDB.mintCSV_Write_Status
 
         ' Only status 0 writes the file. Status 1, 2 and any other value only show a message.
@@ -2242,7 +2240,6 @@ Public Class mFrmMT2352
 
         'ファイル選択
         gobjCommDB.pfcCSV_Write_Main()
-        Dim strPDF_File_Name As String = gobjCommDB.mstrCSV_Write_File_Name
         lngPDF_File_Status = gobjCommDB.mintCSV_Write_Status
 
         Select Case lngPDF_File_Status
