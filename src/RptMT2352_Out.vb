@@ -546,14 +546,14 @@ Public Class RptMT2352_Out
                             '帳票タイトル格納
 
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             ' "*" characters are removed from the item name before printing.
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt店舗From.Text
 
                             If gintIni処理店舗 = 99999 Then
                                 drTitle("TO") = gFrmプリント範囲.txt店舗To.Text
-                                drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                                drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             End If
 
                             dtbTitle.Rows.Add(drTitle)
@@ -569,7 +569,7 @@ Public Class RptMT2352_Out
                             '帳票タイトル格納
 
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = "自由選択"
                             drTitle("TO") = ""
@@ -589,11 +589,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt年月From.Text
                             drTitle("TO") = gFrmプリント範囲.txt年月To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -605,7 +605,7 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt日付From.Text
 
@@ -613,7 +613,7 @@ Public Class RptMT2352_Out
                             ' TOFLAG stays 0 and one date prints.
                             If gFrmプリント範囲.txt日付To.Visible Then
                                 drTitle("TO") = gFrmプリント範囲.txt日付To.Text
-                                drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                                drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             End If
                             dtbTitle.Rows.Add(drTitle)
 
@@ -626,11 +626,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt大分類From.Text
                             drTitle("TO") = gFrmプリント範囲.txt大分類To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
                         End If
 
@@ -641,11 +641,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt分類From.Text
                             drTitle("TO") = gFrmプリント範囲.txt分類To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
                         End If
 
@@ -656,11 +656,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt部門From.Text
                             drTitle("TO") = gFrmプリント範囲.txt部門To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -673,7 +673,7 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             ' A free selection prints this fixed text with no range, and TOFLAG 0
                             ' keeps the To label hidden.
@@ -693,11 +693,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt仕入先From.Text
                             drTitle("TO") = gFrmプリント範囲.txt仕入先To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -710,7 +710,7 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = "自由選択"
                             drTitle("TO") = ""
@@ -727,11 +727,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtメーカーTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -745,7 +745,7 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = "自由選択"
                             drTitle("TO") = ""
@@ -761,11 +761,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt商品From.Text
                             drTitle("TO") = gFrmプリント範囲.txt商品To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -777,11 +777,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt得意先From.Text
                             drTitle("TO") = gFrmプリント範囲.txt得意先To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -794,11 +794,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt担当者From.Text
                             drTitle("TO") = gFrmプリント範囲.txt担当者To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -811,11 +811,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtクラスFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtクラスTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -827,11 +827,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt委託From.Text
                             drTitle("TO") = gFrmプリント範囲.txt委託To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -844,11 +844,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtレポートFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtレポートTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -860,11 +860,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtレジFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtレジTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -875,11 +875,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt品番From.Text
                             drTitle("TO") = gFrmプリント範囲.txt品番To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -890,11 +890,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtカラーFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtカラーTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -905,11 +905,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txtサイズFrom.Text
                             drTitle("TO") = gFrmプリント範囲.txtサイズTo.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -922,11 +922,11 @@ Public Class RptMT2352_Out
                             '帳票タイトル格納
 
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt季節From.Text
                             drTitle("TO") = gFrmプリント範囲.txt季節To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -940,7 +940,7 @@ Public Class RptMT2352_Out
                             '帳票タイトル格納
 
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = "自由選択"
                             drTitle("TO") = ""
@@ -956,11 +956,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt年月日From.Text
                             drTitle("TO") = gFrmプリント範囲.txt年月日To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -971,11 +971,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt年月日２From.Text
                             drTitle("TO") = gFrmプリント範囲.txt年月日２To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -987,11 +987,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt年月日３From.Text
                             drTitle("TO") = gFrmプリント範囲.txt年月日３To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If
@@ -1003,11 +1003,11 @@ Public Class RptMT2352_Out
 
                             '帳票タイトル格納
                             drTitle = dtbTitle.NewRow
-                            drTitle("POSY") = CInt(.gudt項目Data(intPPC).mintPosY)
+                            drTitle("POSY") = .gudt項目Data(intPPC).mintPosY
                             drTitle("NAME") = Replace(.gudt項目Data(intPPC).mstrName, "*", "")
                             drTitle("FROM") = gFrmプリント範囲.txt年月日４From.Text
                             drTitle("TO") = gFrmプリント範囲.txt年月日４To.Text
-                            drTitle("TOFLAG") = CInt(.gudt項目Data(intPPC).mintToTxtFlag)
+                            drTitle("TOFLAG") = .gudt項目Data(intPPC).mintToTxtFlag
                             dtbTitle.Rows.Add(drTitle)
 
                         End If

@@ -1886,8 +1886,8 @@ Public Class mFrmMT2352
                     End If
                 Else
                     .gPara基本(3).blnWhereFlag = True
-                    .gPara基本(3).lngFrom = CType(gintIni処理店舗, Long)
-                    .gPara基本(3).lngTo = CType(gintIni処理店舗, Long)
+                    .gPara基本(3).lngFrom = gintIni処理店舗
+                    .gPara基本(3).lngTo = gintIni処理店舗
 
                 End If
             End If
