@@ -3,7 +3,7 @@ Imports Npgsql
 Imports MT2352
 
 ''' <summary>
-''' Job 5 (F8 ＣＳＶ) through the program, its error paths, the definition-driven filters, and the
+''' F8 ＣＳＶ through the program, its error paths, the definition-driven filters, and the
 ''' statement the aggregation form builds.
 ''' </summary>
 Public Class AggregationTest

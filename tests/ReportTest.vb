@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports MT2352
 
 ''' <summary>
-''' Jobs 2–4: F5 preview, F6 print, F7 PDF of RptMT2352_Out, with the group totals and ratio rules.
+''' F5 preview, F6 print, F7 PDF of RptMT2352_Out, with the group totals and ratio rules.
 ''' </summary>
 Public Class ReportTest
 

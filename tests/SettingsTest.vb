@@ -2,7 +2,7 @@ Imports Npgsql
 Imports MT2352
 
 ''' <summary>
-''' Job 7: Shift+F5 opens FrmMT2352_設定, which saves the 業態 names in one transaction.
+''' Shift+F5 opens FrmMT2352_設定, which saves the 業態 names in one transaction.
 ''' </summary>
 Public Class SettingsTest
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports MT2352
 
 ''' <summary>
-''' Job 1 and 6: the start shows the dialog with its header and function bar; F1 ends the program.
+''' The start shows the dialog with its header and function bar; F1 ends the program.
 ''' </summary>
 Public Class StartTest
 
