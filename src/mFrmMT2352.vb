@@ -1496,7 +1496,7 @@ Public Class mFrmMT2352
     '=========================================================================================
     Private Sub subRowData_Syori(ByVal intYear As Integer, ByVal dROW As DataRow)
         Dim mintFIND(2) As Object
-        Dim mdtbFIND As DataRow
+        Dim rowFind As DataRow
 
         'Key情報のクリア
         gItemData.intSiire = 0
@@ -1518,14 +1518,14 @@ Public Class mFrmMT2352
 
 
         'Find
-        mdtbFIND = gdtbMain.Rows.Find(mintFIND)
+        rowFind = gdtbMain.Rows.Find(mintFIND)
 
         ' The first row for a supplier and store creates the entry. Later rows for the same pair,
         ' including those of the other year, add into it.
-        If mdtbFIND Is Nothing Then
+        If rowFind Is Nothing Then
             subMain_Insert(intYear, dROW)                       '新規レコード追加
         Else
-            subMain_Update(intYear, mdtbFIND, dROW)             '既存レコード更新
+            subMain_Update(intYear, rowFind, dROW)             '既存レコード更新
 
         End If
 
@@ -1533,18 +1533,18 @@ Public Class mFrmMT2352
 
 
     Private Sub subMain_Insert(ByVal intYear As Integer, ByVal dROW As DataRow)
-        Dim mdtbNew As DataRow
+        Dim rowNew As DataRow
 
-        mdtbNew = gdtbMain.NewRow
-        mdtbNew.Item("SIIRE") = gItemData.intSiire
-        mdtbNew.Item("GYOUTAI") = gItemData.intGyoutai
-        mdtbNew.Item("TENPO") = gItemData.intTenpo
+        rowNew = gdtbMain.NewRow
+        rowNew.Item("SIIRE") = gItemData.intSiire
+        rowNew.Item("GYOUTAI") = gItemData.intGyoutai
+        rowNew.Item("TENPO") = gItemData.intTenpo
 
         ' The new row is filled before Rows.Add. This works only because every numeric column has
         ' DefaultValue 0, so the CDec reads in subMain_Update never meet DBNull.
-        subMain_Update(intYear, mdtbNew, dROW)
+        subMain_Update(intYear, rowNew, dROW)
 
-        gdtbMain.Rows.Add(mdtbNew)
+        gdtbMain.Rows.Add(rowNew)
 
     End Sub
 
