@@ -326,16 +326,16 @@ Public Class RptMT2352_Out
 
         With dtbTitle
 
-            Dim dtv1 As DataView = dtbTitle.DefaultView
+            Dim dtvTitle As DataView = dtbTitle.DefaultView
             ' Clone copies only the columns, so the sorted rows are imported one at a time in view
             ' order.
             dtbTitleOrder = dtbTitle.Clone
             ' Sorting by POSY makes the condition rows fill the lbl1 to lbl10 slots in the
             ' vertical order of the items, not in the order intPPC visits them.
-            dtv1.Sort = strsort
+            dtvTitle.Sort = strsort
 
-            For Each dtv2 As DataRowView In dtv1
-                dtbTitleOrder.ImportRow(dtv2.Row)
+            For Each drvTitle As DataRowView In dtvTitle
+                dtbTitleOrder.ImportRow(drvTitle.Row)
             Next
 
             dtbTitle.Clear()   'dtbTitleデータをクリア
