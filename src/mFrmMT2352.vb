@@ -1525,7 +1525,7 @@ Public Class mFrmMT2352
         If rowFind Is Nothing Then
             subMain_Insert(intYear, dROW)                       '新規レコード追加
         Else
-            subMain_Update(intYear, rowFind, dROW)             '既存レコード更新
+            subMain_Update(intYear, rowFind, dROW)              '既存レコード更新
 
         End If
 
